@@ -1,0 +1,2 @@
+<%-- A stand-in for the report server, which cannot be had here. --%>
+<%@ WebService Class="ReportServer.ReportExecution2005" %>
