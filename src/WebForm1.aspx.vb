@@ -92,13 +92,16 @@ Public Class WebForm1
 
         Catch ex As System.Exception
             ' Response.End aborts the thread, and that exception reaches this Catch. Matching its
-            ' message keeps the error page from replacing a report already sent.
+            ' message keeps the error page from replacing a report already sent; it is thrown again,
+            ' as Mono does not always go on with the abort by itself.
             If Not ex.Message = "Thread was being aborted." Then
                 Current.Response.ClearHeaders()
                 Current.Response.ClearContent()
                 Current.Response.ContentType = "text/html"
                 Current.Response.Write("<HTML><BODY><H1>Error</H1><br><br>" & ex.Message & "</BODY></HTML>")
                 Current.Response.End()
+            Else
+                Throw
             End If
         End Try
     End Sub
