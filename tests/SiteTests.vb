@@ -15,12 +15,13 @@ Public Class SiteTests
     <Fact>
     Public Sub ExecuteSendsTheReportForTheYearAlone()
         Dim page As String = Client.GetStringAsync("WebForm1.aspx").Result
+        Dim form As New Dictionary(Of String, String) From {{"cmdExecute", "Execute"}}
+        For Each field As String In {"__VIEWSTATE", "__EVENTVALIDATION"}
+            form(field) = Regex.Match(page, "id=""" & field & """ value=""([^""]*)""").Groups(1).Value
+        Next
         For attempt As Integer = 0 To 39
             Dim year As String = (2003 + attempt Mod 3).ToString()
-            Dim form As New Dictionary(Of String, String) From {{"lstPicYear", year}, {"cmdExecute", "Execute"}}
-            For Each field As String In {"__VIEWSTATE", "__EVENTVALIDATION"}
-                form(field) = Regex.Match(page, "id=""" & field & """ value=""([^""]*)""").Groups(1).Value
-            Next
+            form("lstPicYear") = year
             Dim answer As HttpResponseMessage = Client.PostAsync("WebForm1.aspx", New FormUrlEncodedContent(form)).Result
             Assert.Equal("filename=""ManufacturingByMachineReport.HTM""", String.Join(",", answer.Content.Headers.GetValues("Content-Disposition")))
             Assert.Equal("text/html", answer.Content.Headers.ContentType.MediaType)

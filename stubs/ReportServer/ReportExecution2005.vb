@@ -47,8 +47,8 @@ Public Class ReportExecution2005
     ''' <summary>The execution that the header names; a fault when there is none.</summary>
     Private Function Find() As Execution
         Dim run As Execution = Nothing
-        Dim id As String = If(ExecutionHeaderValue Is Nothing, "", ExecutionHeaderValue.ExecutionID)
-        If id Is Nothing OrElse Not Executions.TryGetValue(id, run) Then Throw New ArgumentException("No execution " & id & " is loaded.")
+        Dim id As String = If(ExecutionHeaderValue?.ExecutionID, "")
+        If Not Executions.TryGetValue(id, run) Then Throw New ArgumentException("No execution " & id & " is loaded.")
         Return run
     End Function
 
