@@ -40,10 +40,10 @@ Public Class WebForm1
     Private Sub cmdExecute_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdExecute.Click
         Dim rsExec As New ReportExecutionService  'change to match your web reference name...
         Dim rsCreds As New Net.NetworkCredential
-        'adjust the following to be your reporting services server
-        rsCreds.UserName = "reportuser"
-        rsCreds.Password = "<password>"
-        rsCreds.Domain = "EXAMPLEDOMAIN"
+        'adjust these appSettings to be your reporting services server
+        rsCreds.UserName = WebConfigurationManager.AppSettings("ReportUserName")
+        rsCreds.Password = WebConfigurationManager.AppSettings("ReportPassword")
+        rsCreds.Domain = WebConfigurationManager.AppSettings("ReportDomain")
 
         rsExec.Credentials = rsCreds
         ' Sends the credentials with each call up front rather than waiting for a challenge,
