@@ -92,9 +92,9 @@ Public Class WebForm1
 
         Catch ex As System.Exception
             ' Response.End aborts the thread, and that exception reaches this Catch. Matching its
-            ' message keeps the error page from replacing a report already sent; it is thrown again,
+            ' type keeps the error page from replacing a report already sent; it is thrown again,
             ' as Mono does not always go on with the abort by itself.
-            If Not ex.Message = "Thread was being aborted." Then
+            If Not TypeOf ex Is Threading.ThreadAbortException Then
                 Current.Response.ClearHeaders()
                 Current.Response.ClearContent()
                 Current.Response.ContentType = "text/html"
