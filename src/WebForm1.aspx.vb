@@ -66,14 +66,11 @@ Public Class WebForm1
         Dim streamIDs() As String = Nothing
         Dim RenderedBytes As Byte() = Nothing
 
-        Dim rsExecInfo As New ExecutionInfo
-        Dim headerInfo As New ExecutionHeader
-
         ' The header must be attached before LoadReport. It carries the execution ID, which ties
         ' SetExecutionParameters and Render to the same loaded report.
-        rsExec.ExecutionHeaderValue = headerInfo
+        rsExec.ExecutionHeaderValue = New ExecutionHeader
         ' These two calls sit outside the Try, so their failures skip the error page below.
-        rsExecInfo = rsExec.LoadReport(RSurl, showHistory)
+        rsExec.LoadReport(RSurl, showHistory)
         rsExec.SetExecutionParameters(rptParams, "en-us")
 
         Try
