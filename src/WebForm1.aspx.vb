@@ -60,7 +60,7 @@ Public Class WebForm1
         rptParam.Name = "Year"
         rptParam.Value = Me.lstPicYear.SelectedValue
         rptParams(0) = rptParam
-        Dim showHistory As String = Nothing
+        Dim historyID As String = Nothing
         Dim encoding As String
         Dim warnings() As [Warning] = Nothing
         Dim streamIDs() As String = Nothing
@@ -70,7 +70,7 @@ Public Class WebForm1
         ' SetExecutionParameters and Render to the same loaded report.
         rsExec.ExecutionHeaderValue = New ExecutionHeader
         ' These two calls sit outside the Try, so their failures skip the error page below.
-        rsExec.LoadReport(RSurl, showHistory)
+        rsExec.LoadReport(RSurl, historyID)
         rsExec.SetExecutionParameters(rptParams, "en-us")
 
         Try
