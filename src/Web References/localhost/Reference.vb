@@ -13,7 +13,7 @@ Namespace localhost
         Public ExecutionHeaderValue As ExecutionHeader
 
         Public Sub New()
-            Url = System.Web.Configuration.WebConfigurationManager.AppSettings("MaxMinFrontEndNornenia.localhost.ReportExecutionService")
+            Url = WebConfigurationManager.AppSettings("MaxMinFrontEndNornenia.localhost.ReportExecutionService")
         End Sub
 
         <SoapHeader("ExecutionHeaderValue", Direction:=SoapHeaderDirection.InOut)>
